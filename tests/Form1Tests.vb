@@ -52,7 +52,7 @@ Public Class Form1Tests
         Return "mousemove --sync " & p.X & " " & p.Y
     End Function
 
-    Private Function UpdateClicked(form As Form) As Integer
+    Private Shared Function UpdateClicked(form As Form) As Integer
         Dim Messages = 0
         Dim Answer As New Timer With {.Interval = 200, .Enabled = True}
         AddHandler Answer.Tick, Sub()
