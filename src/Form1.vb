@@ -73,7 +73,7 @@ Public Class Form1
         CanClose = False
         InstallMods_lbl.Text = "Downloading" & vbCrLf & "Modlist..."
         DownloadFile(FilesPath & "mods.txt", VPSPath & "mods/inf/mods.txt", True)
-        Dim localfiles As String() = IO.Directory.GetFileSystemEntries(ModsPath)
+        Dim localfiles As String() = IO.Directory.GetFiles(ModsPath)
         Dim serverfiles As String() = IO.File.ReadAllLines(FilesPath & "mods.txt")
         Dim filestodl As New List(Of String)
 
@@ -138,27 +138,36 @@ Public Class Form1
 
     Public Function DownloadFile(DownloadPath As String, SSHPath As String, Optional ConnectDisconnect As Boolean = False, Optional ExtractPath As String = "")
         If ConnectDisconnect Then client.Connect()
-        Using fileStream As New System.IO.FileStream(DownloadPath, System.IO.FileMode.Create, System.IO.FileAccess.Write)
-            client.DownloadFile(SSHPath, fileStream)
-        End Using
-        If ConnectDisconnect Then client.Disconnect()
+        Try
+            Using fileStream As New System.IO.FileStream(DownloadPath, System.IO.FileMode.Create, System.IO.FileAccess.Write)
+                client.DownloadFile(SSHPath, fileStream)
+            End Using
+        Catch
+            IO.File.Delete(DownloadPath)
+            Throw
+        Finally
+            If ConnectDisconnect Then client.Disconnect()
+        End Try
         Return True
     End Function
 
     Public Function DownloadDirectory(DownloadPath As String, SSHPath As String, Optional ConnectDisconnect As Boolean = False, Optional ExtractPath As String = "")
         If ConnectDisconnect Then client.Connect()
-        Dim files As IEnumerable(Of SftpFile) = client.ListDirectory(SSHPath)
-        For Each file In files
-            If file.IsDirectory = False AndAlso file.IsSymbolicLink = False Then
-                DownloadFile(DownloadPath & "\" & file.Name, file.FullName)
-            Else
-                If file.Name <> "." AndAlso file.Name <> ".." Then
-                    Dim dir = IO.Directory.CreateDirectory(System.IO.Path.Combine(DownloadPath, file.Name))
-                    DownloadDirectory(dir.FullName, file.FullName)
+        Try
+            Dim files As IEnumerable(Of SftpFile) = client.ListDirectory(SSHPath)
+            For Each file In files
+                If file.IsDirectory = False AndAlso file.IsSymbolicLink = False Then
+                    DownloadFile(DownloadPath & "\" & file.Name, file.FullName)
+                Else
+                    If file.Name <> "." AndAlso file.Name <> ".." Then
+                        Dim dir = IO.Directory.CreateDirectory(System.IO.Path.Combine(DownloadPath, file.Name))
+                        DownloadDirectory(dir.FullName, file.FullName)
+                    End If
                 End If
-            End If
-        Next
-        If ConnectDisconnect Then client.Disconnect()
+            Next
+        Finally
+            If ConnectDisconnect Then client.Disconnect()
+        End Try
         Return True
     End Function
 

@@ -81,9 +81,10 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub InstallMods_RemovesStaleMods_DownloadsMissingOnes_CopiesConfigAndShaderpacks()
+    Public Sub InstallMods_RemovesStaleMods_KeepsSubfolders_DownloadsMissingOnes_CopiesConfigAndShaderpacks()
         Lay(Manager & "AppVerLocal", "app-" & Id)
         Lay(Minecraft & "mods/stale.jar", "stale")
+        Lay(Minecraft & "mods/" & Id & "/data.txt", "data")
         Lay(Minecraft & "mods/kept.jar", "local")
         Lay(Host & "mods/inf/mods.txt", "kept.jar" & vbLf & Id & ".jar")
         Lay(Host & "mods/" & Id & ".jar", "mod " & Id)
@@ -93,11 +94,26 @@ Public Class Form1Tests
         Click(form, "InstallMods_lbl")
         Assert.False(IO.File.Exists(Minecraft & "mods/stale.jar"))
         Assert.Equal("local", IO.File.ReadAllText(Minecraft & "mods/kept.jar"))
+        Assert.Equal("data", IO.File.ReadAllText(Minecraft & "mods/" & Id & "/data.txt"))
         Assert.Equal("mod " & Id, IO.File.ReadAllText(Minecraft & "mods/" & Id & ".jar"))
         Assert.Equal("deep " & Id, IO.File.ReadAllText(Minecraft & "config/" & Id & "/deep.toml"))
         Assert.Equal("shader " & Id, IO.File.ReadAllText(Minecraft & "shaderpacks/" & Id & ".zip"))
         Assert.Equal("mods-" & Id, IO.File.ReadAllText(Files & "ModVer"))
         Assert.False(Label(form, "InstallMods_lbl").Enabled)
+        form.Close()
+    End Sub
+
+    <Fact>
+    Public Sub InstallMods_LeavesNoFileWhereADownloadFailed_SoTheNextRunFetchesIt()
+        Lay(Manager & "AppVerLocal", "app-" & Id)
+        Lay(Host & "mods/inf/mods.txt", Id & ".jar")
+        Dim form = Started()
+        Assert.ThrowsAny(Of Exception)(Sub() Click(form, "InstallMods_lbl"))
+        form.Close()
+        Lay(Host & "mods/" & Id & ".jar", "mod " & Id)
+        form = Started()
+        Click(form, "InstallMods_lbl")
+        Assert.Equal("mod " & Id, IO.File.ReadAllText(Minecraft & "mods/" & Id & ".jar"))
         form.Close()
     End Sub
 
