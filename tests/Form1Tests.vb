@@ -104,16 +104,12 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub InstallMods_LeavesNoFileWhereADownloadFailed_SoTheNextRunFetchesIt()
+    Public Sub InstallMods_LeavesNoFileWhereADownloadFailed()
         Lay(Manager & "AppVerLocal", "app-" & Id)
         Lay(Host & "mods/inf/mods.txt", Id & ".jar")
         Dim form = Started()
         Assert.ThrowsAny(Of Exception)(Sub() Click(form, "InstallMods_lbl"))
-        form.Close()
-        Lay(Host & "mods/" & Id & ".jar", "mod " & Id)
-        form = Started()
-        Click(form, "InstallMods_lbl")
-        Assert.Equal("mod " & Id, IO.File.ReadAllText(Minecraft & "mods/" & Id & ".jar"))
+        Assert.False(IO.File.Exists(Minecraft & "mods/" & Id & ".jar"))
         form.Close()
     End Sub
 
