@@ -117,7 +117,7 @@ Public Class Form1
         CanClose = True
     End Sub
 
-    Private Sub repair_lbl_Click(sender As Object, e As EventArgs) Handles updatemanager_lbl.Click
+    Private Sub updatemanager_lbl_Click(sender As Object, e As EventArgs) Handles updatemanager_lbl.Click
         If IO.File.Exists(ManagerPath & "MMM.exe") Then FileIO.FileSystem.RenameFile(ManagerPath & "MMM.exe", "oldMMM.exe")
         DownloadFile(ManagerPath & "MMM.exe", VPSPath & "manager/MMM.exe", True)
         If IO.File.Exists(ManagerPath & "Renci.SshNet.dll") = False Then DownloadFile(ManagerPath & "Renci.SshNet.dll", VPSPath & "manager/Renci.SshNet.dll", True)
