@@ -75,13 +75,13 @@ Public Class Form1
         DownloadFile(FilesPath & "mods.txt", VPSPath & "mods/inf/mods.txt", True)
         Dim localfiles As String() = IO.Directory.GetFiles(ModsPath)
         Dim serverfiles As String() = IO.File.ReadAllLines(FilesPath & "mods.txt")
-        Dim filestodl As New List(Of String)
+        Dim keptfiles As New List(Of String)
 
         InstallMods_lbl.Text = "Checking" & vbCrLf & "Local Mods..."
         For Each file In localfiles
             file = IO.Path.GetFileName(file)
             If serverfiles.Contains(file) Then
-                filestodl.Add(file)
+                keptfiles.Add(file)
             Else
                 IO.File.Delete(ModsPath & file)
             End If
@@ -90,7 +90,7 @@ Public Class Form1
 
         InstallMods_lbl.Text = "Downloading" & vbCrLf & "Server Mods..."
         For Each file In serverfiles
-            If filestodl.Contains(file) Then
+            If keptfiles.Contains(file) Then
             Else
                 DownloadFile(ModsPath & file, VPSPath & "mods/" & file, True)
             End If
